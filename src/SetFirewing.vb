@@ -569,16 +569,16 @@ Module SetFirewing
                     RegData(finisPosi + 4 + 30) = Keyn12.GetValue("Path", 0)
                     RegData(finisPosi + 5 + 30) = Keyn12.GetValue("Params", 0)
                 End If
+
+                ' The End line is where ReadFileFire stops, and PerevirkaFire looks for it with the
+                ' same formula, 126 + 6 × count. MaxWrite makes WriteFileFire include it as the last
+                ' line.
+                RegData(finisPosi + 6 * CPcount) = "End"
+                MaxWrite = finisPosi + 6 * CPcount
             Else
                 RegData(curposi + 2) = "End"
                 MaxWrite = curposi + 2
             End If
-
-            ' The End line is where ReadFileFire stops, and PerevirkaFire looks for it with the
-            ' same formula, 126 + 6 × count. MaxWrite makes WriteFileFire include it as the last
-            ' line.
-            RegData(finisPosi + 6 * CPcount) = "End"
-            MaxWrite = finisPosi + 6 * CPcount
 
         Else
             ' Without the programmer section the file ends at index 120. That gives 121 lines, and
@@ -622,13 +622,15 @@ Module SetFirewing
         End If
 
         ' A programmer section is only accepted when its End line is exactly where ReadRegFire
-        ' puts it, at 126 + 6 × count. With a count of 1 that is index 132.
+        ' puts it, at 126 + 6 × count, or at 122 for a count of 0. With a count of 1 that is
+        ' index 132.
         If RegData(120) = "AvailableProgrammer" Then
             mPCount = RegData(121)
             mPPosi = 121 + 5
-            ' A section with a programmer count must also carry the CurrentProgrammer label at
+            If mPCount = 0 And RegData(122) = "End" Then mPPosi = 122
+            ' A section that does not end there must also carry the CurrentProgrammer label at
             ' 122.
-            If RegData(122) <> "CurrentProgrammer" Then
+            If mPPosi = 126 And RegData(122) <> "CurrentProgrammer" Then
                 GoTo err
             End If
             If RegData(mPPosi + 6 * mPCount) <> "End" Then

@@ -492,12 +492,12 @@ Module SetProton
                     MyVar.RegData(pozprog + 4 + 30) = RegKeyProg6.GetValue("Path", 0)
                     MyVar.RegData(pozprog + 5 + 30) = RegKeyProg6.GetValue("Params", 0)
                 End If
+                MyVar.RegData(pozprog + (6 * (maxprog))) = "End"
+                MyVar.MaxWrite = pozprog + (6 * (maxprog))
             Else
                 MyVar.RegData(regkeysuka + 2) = "End"
                 MyVar.MaxWrite = regkeysuka + 2
             End If
-            MyVar.RegData(pozprog + (6 * (maxprog))) = "End"
-            MyVar.MaxWrite = pozprog + (6 * (maxprog))
         Else
             'Dont write programmer
             MyVar.RegData(regkeysuka) = "End"
@@ -541,8 +541,10 @@ Module SetProton
                 ' caught.
                 maxprog = MyVar.RegData(75)
                 pozprog = 80
+                ' A backup with a count of 0 has its End line right after the count, at 76.
+                If maxprog = 0 And MyVar.RegData(76) = "End" Then pozprog = 76
 
-                If MyVar.RegData(76) <> "CurrentProgrammer" Then
+                If pozprog = 80 And MyVar.RegData(76) <> "CurrentProgrammer" Then
                     GoTo BadFile
                 End If
                 ' ReadFileProton stops at the first "End", so this test also confirms the file is

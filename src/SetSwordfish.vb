@@ -499,16 +499,16 @@ Module SetSwordfish
                     RegData(MaxPosRead + 4 + 30) = RegKeyProgammer5.GetValue("Path", 0)
                     RegData(MaxPosRead + 5 + 30) = RegKeyProgammer5.GetValue("Params", 0)
                 End If
+
+                ' "End" follows the last block, e.g. two programmers put it at 98, and the file then
+                ' has 99 lines (0 to 98).
+                RegData(MaxPosRead + 6 * NumOfProgrammers) = "End"
+                MaxWrite = MaxPosRead + 6 * NumOfProgrammers
             Else
                 RegData(PosRead + 2) = "End"
                 MaxWrite = PosRead + 2
 
             End If
-
-            ' "End" follows the last block, e.g. two programmers put it at 98, and the file then
-            ' has 99 lines (0 to 98).
-            RegData(MaxPosRead + 6 * NumOfProgrammers) = "End"
-            MaxWrite = MaxPosRead + 6 * NumOfProgrammers
         Else
             ' With no programmer section the file ends at 80, which PerevirkaSword accepts as the
             ' short form.
@@ -557,8 +557,10 @@ Module SetSwordfish
             ' Same 86 base as ReadRegSwortfish: first programmer label after the
             ' current-programmer entries.
             MaxPosRead = 80 + 6 'skip the Main section ++
+            ' A backup with a count of 0 has its "End" right after the count, at 82.
+            If NumOfProgrammers = 0 And RegData(82) = "End" Then MaxPosRead = 82
 
-            If Not (RegData(82) = "CurrentProgrammer") Then
+            If MaxPosRead = 86 And Not (RegData(82) = "CurrentProgrammer") Then
                 GoTo ErrFormat
             End If
 
