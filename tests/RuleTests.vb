@@ -51,10 +51,12 @@ Public Class RuleTests
     Public Sub BackupHoldsTheProgrammersOnlyWithTheBoxOn(ide As String, section As Integer)
         Dim lines = Sample(ide)
         Load(ide, WriteFile("in.stp", lines))
-        Save(ide, True, IO.Path.Combine(Dir, "with.stp"))
-        Save(ide, False, IO.Path.Combine(Dir, "without.stp"))
-        Assert.Equal(lines, IO.File.ReadAllLines(IO.Path.Combine(Dir, "with.stp")))
-        Assert.Equal(lines.Take(section).Concat({"End"}), IO.File.ReadAllLines(IO.Path.Combine(Dir, "without.stp")))
+        Dim withBox = IO.Path.Combine(Dir, "with.stp")
+        Dim withoutBox = IO.Path.Combine(Dir, "without.stp")
+        Save(ide, True, withBox)
+        Save(ide, False, withoutBox)
+        Assert.Equal(lines, IO.File.ReadAllLines(withBox))
+        Assert.Equal(lines.Take(section).Concat({"End"}), IO.File.ReadAllLines(withoutBox))
     End Sub
 
     <Theory>
