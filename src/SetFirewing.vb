@@ -710,18 +710,19 @@ noerr:
 
                 Try
 
-                    Dim objReader As New System.IO.StreamReader(fileToread.FileName)
-                    mByte = 0
-                    ' Reading stops at the first line that is exactly End, and that line is kept
-                    ' in RegData. Later lines are ignored. No value line may be the text End, or
-                    ' the sections after it are never read.
-                    Do
-                        RegData(mByte) = objReader.ReadLine()
-                        mByte += 1
-                    Loop While RegData(mByte - 1) <> "End"
+                    Using objReader As New System.IO.StreamReader(fileToread.FileName)
+                        mByte = 0
+                        ' Reading stops at the first line that is exactly End, and that line is kept
+                        ' in RegData. Later lines are ignored. No value line may be the text End, or
+                        ' the sections after it are never read.
+                        Do
+                            RegData(mByte) = objReader.ReadLine()
+                            mByte += 1
+                        Loop While RegData(mByte - 1) <> "End"
 
-                    ReadFileFire = True
-                    objReader.Close()
+                        ReadFileFire = True
+                        objReader.Close()
+                    End Using
 
                 Catch ex As Exception
                     MessageBox.Show("Cannot read file from disk. Original error: " & ex.Message)

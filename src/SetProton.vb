@@ -593,18 +593,19 @@ BadFile:        ' set error condition.
         ' If the dialog is cancelled, the function returns its default value, False.
         If (openFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
             Try
-                Dim sr As New System.IO.StreamReader(openFileDialog1.FileName)
+                Using sr As New System.IO.StreamReader(openFileDialog1.FileName)
 
-                pozycia = 0
-                Do
-                    ' ReadLine returns Nothing at end of file, so a file with no "End" line never
-                    ' meets the exit test. The loop then leaves only by an exception, which the
-                    ' Catch turns into False.
-                    MyVar.RegData(pozycia) = sr.ReadLine()
-                    pozycia = pozycia + 1
-                Loop Until MyVar.RegData((pozycia - 1)) = "End" 'fail starogo formata
-                ReadFileProton = True
-                sr.Close()
+                    pozycia = 0
+                    Do
+                        ' ReadLine returns Nothing at end of file, so a file with no "End" line never
+                        ' meets the exit test. The loop then leaves only by an exception, which the
+                        ' Catch turns into False; Using closes the file first.
+                        MyVar.RegData(pozycia) = sr.ReadLine()
+                        pozycia = pozycia + 1
+                    Loop Until MyVar.RegData((pozycia - 1)) = "End" 'fail starogo formata
+                    ReadFileProton = True
+                    sr.Close()
+                End Using
             Catch Ex As Exception
                 MessageBox.Show("Cannot read file from disk. Original error: " & Ex.Message)
                 ReadFileProton = False

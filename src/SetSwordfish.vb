@@ -645,19 +645,21 @@ ErrFormat:
         If OpenFile.ShowDialog() = DialogResult.OK Then
             Try
                 myRead = New StreamReader(OpenFile.FileName)
+                Using myRead
 
-                ' Line n of the file lands in RegData(n), so labels and values must sit at the
-                ' same indices ReadRegSwortfish gives them.
-                PosRead = 0
-                ' Reading stops at the first line that is exactly "End"; nothing after it is read,
-                ' and entries past it keep whatever they held before.
-                Do
-                    RegData(PosRead) = myRead.ReadLine
-                    PosRead += 1
-                Loop Until RegData(PosRead - 1) = "End"
-                ReadFileSword = True
+                    ' Line n of the file lands in RegData(n), so labels and values must sit at the
+                    ' same indices ReadRegSwortfish gives them.
+                    PosRead = 0
+                    ' Reading stops at the first line that is exactly "End"; nothing after it is read,
+                    ' and entries past it keep whatever they held before.
+                    Do
+                        RegData(PosRead) = myRead.ReadLine
+                        PosRead += 1
+                    Loop Until RegData(PosRead - 1) = "End"
+                    ReadFileSword = True
 
-                myRead.Close()
+                    myRead.Close()
+                End Using
             Catch Ex As Exception
                 ' Any error while opening or reading, including index or Byte range errors, ends
                 ' up here as a message and a False return.
