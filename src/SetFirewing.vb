@@ -625,6 +625,8 @@ Module SetFirewing
         ' puts it, at 126 + 6 × count, or at 122 for a count of 0. With a count of 1 that is
         ' index 132.
         If RegData(120) = "AvailableProgrammer" Then
+            ' A count that is no number from 0 to 255, or too large for the file, goes to err.
+            On Error GoTo err
             mPCount = RegData(121)
             mPPosi = 121 + 5
             If mPCount = 0 And RegData(122) = "End" Then mPPosi = 122

@@ -537,8 +537,9 @@ Module SetProton
 
         Select Case MyVar.RegData(74)
             Case "AvailableProgrammer"
-                ' A non-numeric count, or one above 255, raises an exception here that is not
-                ' caught.
+                ' A non-numeric count, or one too large for the file, raises an exception that
+                ' goes to BadFile.
+                On Error GoTo BadFile
                 maxprog = MyVar.RegData(75)
                 pozprog = 80
                 ' A backup with a count of 0 has its End line right after the count, at 76.

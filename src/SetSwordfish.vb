@@ -551,8 +551,9 @@ Module SetSwordfish
         ' Index 80 decides between the full form with programmers and the short form that ends
         ' there.
         If RegData(80) = "AvailableProgrammer" Then
-            ' CByte raises an exception for a count that is not a number from 0 to 255; nothing in
-            ' this function catches it.
+            ' CByte raises an exception for a count that is not a number from 0 to 255, and so
+            ' does a count too large for the file; both go to ErrFormat.
+            On Error GoTo ErrFormat
             NumOfProgrammers = CByte(RegData(81)) '0-.. CurrentProgrammer
             ' Same 86 base as ReadRegSwortfish: first programmer label after the
             ' current-programmer entries.
