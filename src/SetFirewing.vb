@@ -265,6 +265,9 @@ Module SetFirewing
         End If
 
         pkey.Close()
+        For Each key As Microsoft.Win32.RegistryKey In {MainKeyn, Keyn2, Keyn3, Keyn4, Keyn5, Keyn6, Keyn7, Keyn8, Keyn9, Keyn10, Keyn11, Keyn12, Keyn13}
+            If key IsNot Nothing Then key.Close()
+        Next
 
     End Sub
     ''' <summary>

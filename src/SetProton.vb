@@ -236,6 +236,9 @@ Module SetProton
         End If
 
         RegKey5.Close()
+        For Each key As RegistryKey In {RegKey1, RegKey2, RegKey3, RegKeyProg, RegKeyProg0, RegKeyProg1, RegKeyProg2, RegKeyProg3, RegKeyProg4, RegKeyProg5, RegKeyProg6, RegKeyProgC}
+            If key IsNot Nothing Then key.Close()
+        Next
     End Sub
 
     ''' <summary>

@@ -252,6 +252,9 @@ Module SetSwordfish
         End If
 
         RegKey.Close()
+        For Each key As RegistryKey In {RegKeyOptions, RegKeyHighlighter, RegKeyCodeEx, RegKeyCompiler, RegKeyAvaliableProgrammer, RegKeyProgammer0, RegKeyProgammer1, RegKeyProgammer2, RegKeyProgammer3, RegKeyProgammer4, RegKeyProgammer5, RegKeyCurrentProgrammer}
+            If key IsNot Nothing Then key.Close()
+        Next
     End Sub
 
     ''' <summary>
