@@ -602,8 +602,7 @@ Module SetFirewing
     Public Function PerevirkaFire() As Boolean
 
         Dim mPCount, mPPosi As Byte
-        Dim mF As Boolean
-        mF = True
+        PerevirkaFire = True
         ' Labels are compared as exact text; any other text at these indexes goes to err.
         If RegData(0) <> """FirewingIDE"" Setting File" Then
             GoTo err
@@ -653,31 +652,24 @@ Module SetFirewing
             ReadProgammers = False
         End If
 
-        GoTo noerr
+        Exit Function
 
 err:
         MessageBox.Show("Not Correct File Format", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        mF = False
-noerr:
-        PerevirkaFire = mF
-
+        PerevirkaFire = False
     End Function
 
     Public Sub WriteFileFire()
-
-        Dim Tm As Date = Now
-        Dim tmpfileName As String
 
         With FormMain.SaveFileDialog1
             .InitialDirectory = Application.StartupPath
             .Filter = "Setting Files|*.stp"
             ' The suggested name carries today's date in yyyy_MM_dd form, so saves made on
             ' different days get different default names.
-            .FileName = "FirewingSetting_" & Format(Tm, "yyyy_MM_dd") & ".stp"
+            .FileName = "FirewingSetting_" & Format(Now, "yyyy_MM_dd") & ".stp"
             .Title = "Save As"
             If .ShowDialog() = DialogResult.OK Then
-                tmpfileName = .FileName
-                Dim objWriter As New System.IO.StreamWriter(tmpfileName)
+                Dim objWriter As New System.IO.StreamWriter(.FileName)
 
                 ' MaxWrite is the index of the End line, so the bound is inclusive and End is
                 ' written as the last line. A StreamWriter on an existing path replaces its
@@ -698,11 +690,8 @@ noerr:
     ''' </summary>
     Public Function ReadFileFire() As Boolean
 
-        Dim mFilestream As System.IO.Stream
         Dim fileToread As New OpenFileDialog()
         Dim mByte As Byte
-
-        mFilestream = Nothing
 
         With fileToread
             .InitialDirectory = Application.StartupPath

@@ -581,11 +581,8 @@ BadFile:        ' set error condition.
     ''' when an "End" line was reached.
     ''' </summary>
     Function ReadFileProton() As Boolean
-        Dim Stream As System.IO.Stream
         Dim openFileDialog1 As New OpenFileDialog()
         Dim pozycia As Byte
-
-        Stream = Nothing
 
         openFileDialog1.InitialDirectory = Application.StartupPath
         openFileDialog1.Filter = "Setting Files (*.stp)|*.stp|All Files (*.*)|*.*"
@@ -619,19 +616,16 @@ BadFile:        ' set error condition.
 
     Sub WriteFileProton()
         ' Code that writes the file.
-        Dim mynow As Date
-        mynow = Now()
         ' Set default file format (the selected below unless specified extension would be saved to this format)
         With FormMain.SaveFileDialog1
             .InitialDirectory = Application.StartupPath
             .Filter = "Setting Files|*.stp"
             ' The default name carries today's date in yyyy_MM_dd form, so saves on different days
             ' do not share a name.
-            .FileName = "ProtonSetting_" & Format(mynow, "yyyy_MM_dd") & ".stp"
+            .FileName = "ProtonSetting_" & Format(Now(), "yyyy_MM_dd") & ".stp"
             .Title = "Save As"
             If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                Dim fili As String = .FileName
-                Dim SciStream As New System.IO.StreamWriter(fili)
+                Dim SciStream As New System.IO.StreamWriter(.FileName)
                 Dim i As Byte
                 ' i is a Byte, so at most 256 lines, 0 to 255, can be written. Including MaxWrite
                 ' in the range is what writes the closing "End".

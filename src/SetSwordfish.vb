@@ -599,23 +599,20 @@ ErrFormat:
     Public Sub WriteFileSword()
         Dim myWrite As StreamWriter
         Dim SaveFile As SaveFileDialog
-        Dim LoadCurData As Date
         Dim PosWrite As Byte
 
-        LoadCurData = Now()
         ' The main form's dialog is reused, so these settings stay on it after this call.
         SaveFile = FormMain.SaveFileDialog1
         SaveFile.InitialDirectory = Application.StartupPath
         SaveFile.Filter = "Setting Files|*.stp"
         ' Suggested name carries the current date as year_month_day, so backups sort by date when
         ' sorted by name.
-        SaveFile.FileName = "SwordfishSetting_" + Format(LoadCurData, "yyyy_MM_dd") + ".stp"
+        SaveFile.FileName = "SwordfishSetting_" + Format(Now(), "yyyy_MM_dd") + ".stp"
         SaveFile.Title = "Save As"
         ' Cancel writes nothing.
         If SaveFile.ShowDialog() = DialogResult.OK Then
-            Dim pathfilename As String = SaveFile.FileName
             ' This constructor replaces an existing file of the same name and writes UTF-8 text.
-            myWrite = New StreamWriter(pathfilename)
+            myWrite = New StreamWriter(SaveFile.FileName)
             ' Inclusive bound, so the closing "End" line at MaxWrite is written too.
             For PosWrite = 0 To MaxWrite
                 myWrite.WriteLine(RegData(PosWrite))
@@ -631,12 +628,9 @@ ErrFormat:
     ''' its default, False. The content is only checked later by PerevirkaSword.
     ''' </summary>
     Public Function ReadFileSword() As Boolean
-        Dim myRead As StreamReader
         Dim OpenFile As OpenFileDialog
         Dim PosRead As Byte
-        Dim myStream As Stream
 
-        myStream = Nothing
         OpenFile = New OpenFileDialog()
 
         OpenFile.InitialDirectory = Application.StartupPath
@@ -648,8 +642,7 @@ ErrFormat:
 
         If OpenFile.ShowDialog() = DialogResult.OK Then
             Try
-                myRead = New StreamReader(OpenFile.FileName)
-                Using myRead
+                Using myRead As New StreamReader(OpenFile.FileName)
 
                     ' Line n of the file lands in RegData(n), so labels and values must sit at the
                     ' same indices ReadRegSwortfish gives them.
