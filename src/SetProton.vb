@@ -11,7 +11,7 @@ Module SetProton
 
         Dim maxprog As Byte 'size of prog
         Dim pozprog As Byte
-        Dim regkeysuka As Byte
+        Dim pozcount As Byte
 
         Dim RegKey5 As RegistryKey
 
@@ -150,13 +150,13 @@ Module SetProton
         ' section. Otherwise the programmer keys in the registry are left as they are.
         If MyVar.ReadProgammers = True Then 'Запись программаторов
             maxprog = Val(MyVar.RegData(75))
-            regkeysuka = 75
-            pozprog = regkeysuka + 6
+            pozcount = 75
+            pozprog = pozcount + 6
 
             If RegKeyProg0 Is Nothing Then
                 RegKeyProg0 = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer")
             End If
-            RegKeyProg0.SetValue("Count", Val(MyVar.RegData(regkeysuka)), Microsoft.Win32.RegistryValueKind.DWord)
+            RegKeyProg0.SetValue("Count", Val(MyVar.RegData(pozcount)), Microsoft.Win32.RegistryValueKind.DWord)
 
             ' With a count of 0 only Count is written, and CurrentProgrammer and the numbered
             ' subkeys keep their current contents. Subkeys numbered at or above the count are
@@ -165,9 +165,9 @@ Module SetProton
                 If RegKeyProgC Is Nothing Then 'Create subkey RegKeyProgC
                     RegKeyProgC = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\CurrentProgrammer")
                 End If
-                RegKeyProgC.SetValue("DisplayName", MyVar.RegData(regkeysuka + 2), Microsoft.Win32.RegistryValueKind.String)
-                RegKeyProgC.SetValue("PluginRedirect", Val(MyVar.RegData(regkeysuka + 3)), Microsoft.Win32.RegistryValueKind.DWord)
-                RegKeyProgC.SetValue("PluginRedirectName", MyVar.RegData(regkeysuka + 4), Microsoft.Win32.RegistryValueKind.String)
+                RegKeyProgC.SetValue("DisplayName", MyVar.RegData(pozcount + 2), Microsoft.Win32.RegistryValueKind.String)
+                RegKeyProgC.SetValue("PluginRedirect", Val(MyVar.RegData(pozcount + 3)), Microsoft.Win32.RegistryValueKind.DWord)
+                RegKeyProgC.SetValue("PluginRedirectName", MyVar.RegData(pozcount + 4), Microsoft.Win32.RegistryValueKind.String)
 
                 If RegKeyProg1 Is Nothing Then
                     RegKeyProg1 = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer\\0")
@@ -251,7 +251,7 @@ Module SetProton
         'Read Value
         Dim maxprog As Byte 'size of prog
         Dim pozprog As Byte
-        Dim regkeysuka As Byte
+        Dim pozsection As Byte
 
         Dim RegKey1 As RegistryKey
         Dim RegKey2 As RegistryKey
@@ -391,7 +391,7 @@ Module SetProton
         MyVar.RegData(73) = Format(RegKeyProg.GetValue("c30_device", 0), "")
 
         'Teper programmaty
-        regkeysuka = 74
+        pozsection = 74
 
 
         If MyVar.SaveProgammers Then 'Write Programmer
@@ -399,16 +399,16 @@ Module SetProton
                 ReadRegProton = False
                 Exit Function
             End If
-            MyVar.RegData(regkeysuka) = "AvailableProgrammer"
-            MyVar.RegData(regkeysuka + 1) = Format(RegKeyProg0.GetValue("Count", 0), "")
+            MyVar.RegData(pozsection) = "AvailableProgrammer"
+            MyVar.RegData(pozsection + 1) = Format(RegKeyProg0.GetValue("Count", 0), "")
 
             ' The count text is converted to Byte here. A non-numeric count or one above 255
             ' raises an exception that this function does not catch.
-            maxprog = MyVar.RegData(regkeysuka + 1)
+            maxprog = MyVar.RegData(pozsection + 1)
             ' This is 80, the first line of the Programmer-0 block. PerevirkaProton uses the same
             ' value as a literal, and WriteRegProton uses it as 75 + 6, so all three must change
             ' together.
-            pozprog = regkeysuka + 6
+            pozprog = pozsection + 6
 
 
             ' Only programmer subkeys 0 to 5 are read, one more for each count step above zero.
@@ -417,10 +417,10 @@ Module SetProton
                     ReadRegProton = False
                     Exit Function
                 End If
-                MyVar.RegData(regkeysuka + 2) = "CurrentProgrammer"
-                MyVar.RegData(regkeysuka + 3) = RegKeyProgC.GetValue("DisplayName", 0)
-                MyVar.RegData(regkeysuka + 4) = Format(RegKeyProgC.GetValue("PluginRedirect", 0), "")
-                MyVar.RegData(regkeysuka + 5) = RegKeyProgC.GetValue("PluginRedirectName", 0)
+                MyVar.RegData(pozsection + 2) = "CurrentProgrammer"
+                MyVar.RegData(pozsection + 3) = RegKeyProgC.GetValue("DisplayName", 0)
+                MyVar.RegData(pozsection + 4) = Format(RegKeyProgC.GetValue("PluginRedirect", 0), "")
+                MyVar.RegData(pozsection + 5) = RegKeyProgC.GetValue("PluginRedirectName", 0)
 
                 If RegKeyProg1 Is Nothing Then
                     ReadRegProton = False
@@ -498,13 +498,13 @@ Module SetProton
                 MyVar.RegData(pozprog + (6 * (maxprog))) = "End"
                 MyVar.MaxWrite = pozprog + (6 * (maxprog))
             Else
-                MyVar.RegData(regkeysuka + 2) = "End"
-                MyVar.MaxWrite = regkeysuka + 2
+                MyVar.RegData(pozsection + 2) = "End"
+                MyVar.MaxWrite = pozsection + 2
             End If
         Else
             'Dont write programmer
-            MyVar.RegData(regkeysuka) = "End"
-            MyVar.MaxWrite = regkeysuka
+            MyVar.RegData(pozsection) = "End"
+            MyVar.MaxWrite = pozsection
         End If
         ReadRegProton = True
     End Function
