@@ -13,14 +13,14 @@ Module SetProton
         Dim pozprog As Byte
         Dim pozcount As Byte
 
-        Dim RegKey5 As RegistryKey
+        Dim RegKeyIDE As RegistryKey
 
         Dim RegKey1 As RegistryKey
         Dim RegKey2 As RegistryKey
-        Dim RegKey3 As RegistryKey
-        Dim RegKeyProg As RegistryKey
+        Dim RegKeyCodeEx As RegistryKey
+        Dim RegKeyCompiler As RegistryKey
 
-        Dim RegKeyProg0 As RegistryKey
+        Dim RegKeyAvailableProgrammer As RegistryKey
         Dim RegKeyProg1 As RegistryKey
         Dim RegKeyProg2 As RegistryKey
         Dim RegKeyProg3 As RegistryKey
@@ -31,15 +31,15 @@ Module SetProton
         Dim RegKeyProgC As RegistryKey 'Current Programmer
 
         'Regedit key
-        RegKey5 = Registry.CurrentUser.OpenSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE", True)
+        RegKeyIDE = Registry.CurrentUser.OpenSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE", True)
         ' Key names here mix "SOFTWARE" and "Software", but registry key names are
         ' case-insensitive, so both refer to the same key.
         RegKey2 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\Options", True)
         RegKey1 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\Options\\Highlighter", True)
-        RegKey3 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\CodeEx", True)
-        RegKeyProg = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\Compiler", True)
+        RegKeyCodeEx = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\CodeEx", True)
+        RegKeyCompiler = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\Compiler", True)
 
-        RegKeyProg0 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer", True)
+        RegKeyAvailableProgrammer = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer", True)
         RegKeyProg1 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer\\0", True)
         RegKeyProg2 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer\\1", True)
         RegKeyProg3 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer\\2", True)
@@ -50,8 +50,8 @@ Module SetProton
         RegKeyProgC = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\CurrentProgrammer", True)
 
 
-        If RegKey5 Is Nothing Then
-            RegKey5 = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE") 'Create Version Key
+        If RegKeyIDE Is Nothing Then
+            RegKeyIDE = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE") 'Create Version Key
         End If
 
         If RegKey1 Is Nothing Then 'Create subkey Highlighter
@@ -134,17 +134,17 @@ Module SetProton
         RegKey2.SetValue("LockToolbar", Val(MyVar.RegData(66)), Microsoft.Win32.RegistryValueKind.DWord)
         RegKey2.SetValue("DefaultSourceFolder", MyVar.RegData(67), Microsoft.Win32.RegistryValueKind.String)
 
-        If RegKey3 Is Nothing Then 'Create subkey CodeEx
-            RegKey3 = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\CodeEx")
+        If RegKeyCodeEx Is Nothing Then 'Create subkey CodeEx
+            RegKeyCodeEx = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\CodeEx")
         End If
-        RegKey3.SetValue("Width", Val(MyVar.RegData(69)), Microsoft.Win32.RegistryValueKind.DWord)
-        RegKey3.SetValue("Visible", Val(MyVar.RegData(70)), Microsoft.Win32.RegistryValueKind.DWord)
-        RegKey3.SetValue("SortNodes", Val(MyVar.RegData(71)), Microsoft.Win32.RegistryValueKind.DWord)
+        RegKeyCodeEx.SetValue("Width", Val(MyVar.RegData(69)), Microsoft.Win32.RegistryValueKind.DWord)
+        RegKeyCodeEx.SetValue("Visible", Val(MyVar.RegData(70)), Microsoft.Win32.RegistryValueKind.DWord)
+        RegKeyCodeEx.SetValue("SortNodes", Val(MyVar.RegData(71)), Microsoft.Win32.RegistryValueKind.DWord)
 
-        If RegKeyProg Is Nothing Then 'Create subkey Compiler
-            RegKeyProg = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\Compiler")
+        If RegKeyCompiler Is Nothing Then 'Create subkey Compiler
+            RegKeyCompiler = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\Compiler")
         End If
-        RegKeyProg.SetValue("c30_device", Val(MyVar.RegData(73)), Microsoft.Win32.RegistryValueKind.DWord)
+        RegKeyCompiler.SetValue("c30_device", Val(MyVar.RegData(73)), Microsoft.Win32.RegistryValueKind.DWord)
 
         ' PerevirkaProton sets ReadProgammers only when the file had an AvailableProgrammer
         ' section. Otherwise the programmer keys in the registry are left as they are.
@@ -153,10 +153,10 @@ Module SetProton
             pozcount = 75
             pozprog = pozcount + 6
 
-            If RegKeyProg0 Is Nothing Then
-                RegKeyProg0 = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer")
+            If RegKeyAvailableProgrammer Is Nothing Then
+                RegKeyAvailableProgrammer = Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer")
             End If
-            RegKeyProg0.SetValue("Count", Val(MyVar.RegData(pozcount)), Microsoft.Win32.RegistryValueKind.DWord)
+            RegKeyAvailableProgrammer.SetValue("Count", Val(MyVar.RegData(pozcount)), Microsoft.Win32.RegistryValueKind.DWord)
 
             ' With a count of 0 only Count is written, and CurrentProgrammer and the numbered
             ' subkeys keep their current contents. Subkeys numbered at or above the count are
@@ -235,8 +235,8 @@ Module SetProton
             End If
         End If
 
-        RegKey5.Close()
-        For Each key As RegistryKey In {RegKey1, RegKey2, RegKey3, RegKeyProg, RegKeyProg0, RegKeyProg1, RegKeyProg2, RegKeyProg3, RegKeyProg4, RegKeyProg5, RegKeyProg6, RegKeyProgC}
+        RegKeyIDE.Close()
+        For Each key As RegistryKey In {RegKey1, RegKey2, RegKeyCodeEx, RegKeyCompiler, RegKeyAvailableProgrammer, RegKeyProg1, RegKeyProg2, RegKeyProg3, RegKeyProg4, RegKeyProg5, RegKeyProg6, RegKeyProgC}
             If key IsNot Nothing Then key.Close()
         Next
     End Sub
@@ -255,10 +255,10 @@ Module SetProton
 
         Dim RegKey1 As RegistryKey
         Dim RegKey2 As RegistryKey
-        Dim RegKey3 As RegistryKey
-        Dim RegKeyProg As RegistryKey
+        Dim RegKeyCodeEx As RegistryKey
+        Dim RegKeyCompiler As RegistryKey
 
-        Dim RegKeyProg0 As RegistryKey
+        Dim RegKeyAvailableProgrammer As RegistryKey
         Dim RegKeyProg1 As RegistryKey
         Dim RegKeyProg2 As RegistryKey
         Dim RegKeyProg3 As RegistryKey
@@ -270,10 +270,10 @@ Module SetProton
         '[HKEY_CURRENT_USER\Software\MecaniqueUK\ProtonIDE\Options\Highlighter]
         RegKey2 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\Options", True)
         RegKey1 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\Options\\Highlighter", True)
-        RegKey3 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\CodeEx", True)
-        RegKeyProg = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\Compiler", True)
+        RegKeyCodeEx = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\CodeEx", True)
+        RegKeyCompiler = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\Compiler", True)
 
-        RegKeyProg0 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer", True)
+        RegKeyAvailableProgrammer = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer", True)
         RegKeyProg1 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer\\0", True)
         RegKeyProg2 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer\\1", True)
         RegKeyProg3 = Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\ProtonIDE\\AvailableProgrammer\\2", True)
@@ -374,33 +374,33 @@ Module SetProton
         MyVar.RegData(66) = Format(RegKey2.GetValue("LockToolbar", 0), "")
         MyVar.RegData(67) = RegKey2.GetValue("DefaultSourceFolder", 0)
 
-        If RegKey3 Is Nothing Then
+        If RegKeyCodeEx Is Nothing Then
             ReadRegProton = False
             Exit Function
         End If
         MyVar.RegData(68) = "CodeEx"
-        MyVar.RegData(69) = Format(RegKey3.GetValue("Width", 0), "")
-        MyVar.RegData(70) = Format(RegKey3.GetValue("Visible", 0), "")
-        MyVar.RegData(71) = Format(RegKey3.GetValue("SortNodes", 0), "")
+        MyVar.RegData(69) = Format(RegKeyCodeEx.GetValue("Width", 0), "")
+        MyVar.RegData(70) = Format(RegKeyCodeEx.GetValue("Visible", 0), "")
+        MyVar.RegData(71) = Format(RegKeyCodeEx.GetValue("SortNodes", 0), "")
 
-        If RegKeyProg Is Nothing Then
+        If RegKeyCompiler Is Nothing Then
             ReadRegProton = False
             Exit Function
         End If
         MyVar.RegData(72) = "Compiler"
-        MyVar.RegData(73) = Format(RegKeyProg.GetValue("c30_device", 0), "")
+        MyVar.RegData(73) = Format(RegKeyCompiler.GetValue("c30_device", 0), "")
 
         'Teper programmaty
         pozsection = 74
 
 
         If MyVar.SaveProgammers Then 'Write Programmer
-            If RegKeyProg0 Is Nothing Then
+            If RegKeyAvailableProgrammer Is Nothing Then
                 ReadRegProton = False
                 Exit Function
             End If
             MyVar.RegData(pozsection) = "AvailableProgrammer"
-            MyVar.RegData(pozsection + 1) = Format(RegKeyProg0.GetValue("Count", 0), "")
+            MyVar.RegData(pozsection + 1) = Format(RegKeyAvailableProgrammer.GetValue("Count", 0), "")
 
             ' The count text is converted to Byte here. A non-numeric count or one above 255
             ' raises an exception that this function does not catch.
