@@ -15,16 +15,16 @@ Module SetFirewing
         Dim Keyn5 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\Options\\Highlighter", True)
         Dim Keyn4 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\Options\\CodeFolding", True)
         Dim Keyn3 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\CodeEx", True)
-        Dim Keyn2 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\Compiler", True)
+        Dim RegKeyCompiler As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\Compiler", True)
 
-        Dim Keyn6 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer", True)
+        Dim RegKeyAvailableProgrammer As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer", True)
         Dim Keyn7 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\0", True)
         Dim Keyn8 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\1", True)
         Dim Keyn9 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\2", True)
         Dim Keyn10 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\3", True)
         Dim Keyn11 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\4", True)
         Dim Keyn12 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\5", True)
-        Dim Keyn13 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\CurrentProgrammer", True)
+        Dim RegKeyCurrentProgrammer As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\CurrentProgrammer", True)
         If pkey Is Nothing Then
             pkey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\FirewingIDE")
         End If
@@ -157,14 +157,14 @@ Module SetFirewing
         Keyn3.SetValue("AutoExpInt", Val(RegData(112)), Microsoft.Win32.RegistryValueKind.DWord)
         Keyn3.SetValue("AutoExpMac", Val(RegData(113)), Microsoft.Win32.RegistryValueKind.DWord)
 
-        If Keyn2 Is Nothing Then
-            Keyn2 = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\FirewingIDE\\Compiler")
+        If RegKeyCompiler Is Nothing Then
+            RegKeyCompiler = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\FirewingIDE\\Compiler")
         End If
-        Keyn2.SetValue("GenerateCOFF", Val(RegData(115)), Microsoft.Win32.RegistryValueKind.DWord)
-        Keyn2.SetValue("UseBootloaderScript", Val(RegData(116)), Microsoft.Win32.RegistryValueKind.DWord)
-        Keyn2.SetValue("Optimize", RegData(117), Microsoft.Win32.RegistryValueKind.String)
-        Keyn2.SetValue("DeleteWorkingFiles", Val(RegData(118)), Microsoft.Win32.RegistryValueKind.DWord)
-        Keyn2.SetValue("GCCOptimize", RegData(119), Microsoft.Win32.RegistryValueKind.String)
+        RegKeyCompiler.SetValue("GenerateCOFF", Val(RegData(115)), Microsoft.Win32.RegistryValueKind.DWord)
+        RegKeyCompiler.SetValue("UseBootloaderScript", Val(RegData(116)), Microsoft.Win32.RegistryValueKind.DWord)
+        RegKeyCompiler.SetValue("Optimize", RegData(117), Microsoft.Win32.RegistryValueKind.String)
+        RegKeyCompiler.SetValue("DeleteWorkingFiles", Val(RegData(118)), Microsoft.Win32.RegistryValueKind.DWord)
+        RegKeyCompiler.SetValue("GCCOptimize", RegData(119), Microsoft.Win32.RegistryValueKind.String)
 
         ' Programmer keys are only touched when the file had a programmer section. Otherwise the
         ' existing programmer settings stay as they are.
@@ -184,21 +184,21 @@ Module SetFirewing
             ' label at 132.
             finisPosi = curposi + 6
 
-            If Keyn6 Is Nothing Then
-                Keyn6 = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer")
+            If RegKeyAvailableProgrammer Is Nothing Then
+                RegKeyAvailableProgrammer = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer")
             End If
-            Keyn6.SetValue("Count", Val(RegData(curposi)), Microsoft.Win32.RegistryValueKind.DWord)
+            RegKeyAvailableProgrammer.SetValue("Count", Val(RegData(curposi)), Microsoft.Win32.RegistryValueKind.DWord)
 
             ' With a count of 0 only Count is written, and CurrentProgrammer and the numbered keys
             ' are left unchanged. Numbered keys above the count are also left in place.
             If (CPcount > 0) Then
 
-                If Keyn13 Is Nothing Then
-                    Keyn13 = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\FirewingIDE\\CurrentProgrammer")
+                If RegKeyCurrentProgrammer Is Nothing Then
+                    RegKeyCurrentProgrammer = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\FirewingIDE\\CurrentProgrammer")
                 End If
-                Keyn13.SetValue("DisplayName", RegData(curposi + 2), Microsoft.Win32.RegistryValueKind.String)
-                Keyn13.SetValue("PluginRedirect", Val(RegData(curposi + 3)), Microsoft.Win32.RegistryValueKind.DWord)
-                Keyn13.SetValue("PluginRedirectName", RegData(curposi + 4), Microsoft.Win32.RegistryValueKind.String)
+                RegKeyCurrentProgrammer.SetValue("DisplayName", RegData(curposi + 2), Microsoft.Win32.RegistryValueKind.String)
+                RegKeyCurrentProgrammer.SetValue("PluginRedirect", Val(RegData(curposi + 3)), Microsoft.Win32.RegistryValueKind.DWord)
+                RegKeyCurrentProgrammer.SetValue("PluginRedirectName", RegData(curposi + 4), Microsoft.Win32.RegistryValueKind.String)
 
                 If Keyn7 Is Nothing Then
                     Keyn7 = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\0")
@@ -265,7 +265,7 @@ Module SetFirewing
         End If
 
         pkey.Close()
-        For Each key As Microsoft.Win32.RegistryKey In {MainKeyn, Keyn2, Keyn3, Keyn4, Keyn5, Keyn6, Keyn7, Keyn8, Keyn9, Keyn10, Keyn11, Keyn12, Keyn13}
+        For Each key As Microsoft.Win32.RegistryKey In {MainKeyn, RegKeyCompiler, Keyn3, Keyn4, Keyn5, RegKeyAvailableProgrammer, Keyn7, Keyn8, Keyn9, Keyn10, Keyn11, Keyn12, RegKeyCurrentProgrammer}
             If key IsNot Nothing Then key.Close()
         Next
 
@@ -281,9 +281,9 @@ Module SetFirewing
         Dim Keyn5 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\Options\\Highlighter", True)
         Dim Keyn4 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\Options\\CodeFolding", True)
         Dim Keyn3 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\CodeEx", True)
-        Dim Keyn2 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\Compiler", True)
+        Dim RegKeyCompiler As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\Compiler", True)
 
-        Dim Keyn6 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer", True)
+        Dim RegKeyAvailableProgrammer As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer", True)
 
         Dim Keyn7 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\0", True)
         Dim Keyn8 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\1", True)
@@ -292,7 +292,7 @@ Module SetFirewing
         Dim Keyn11 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\4", True)
         Dim Keyn12 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\AvailableProgrammer\\5", True)
 
-        Dim Keyn13 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\CurrentProgrammer", True)
+        Dim RegKeyCurrentProgrammer As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\MecaniqueUK\\FirewingIDE\\CurrentProgrammer", True)
 
         ' Index 0 is the file signature that PerevirkaFire compares as exact text.
         RegData(0) = """FirewingIDE"" Setting File"
@@ -455,16 +455,16 @@ Module SetFirewing
         RegData(112) = Format(Keyn3.GetValue("AutoExpInt", 0), "")
         RegData(113) = Format(Keyn3.GetValue("AutoExpMac", 0), "")
 
-        If Keyn2 Is Nothing Then
+        If RegKeyCompiler Is Nothing Then
             Return False
         End If
         RegData(114) = "Compiler"
 
-        RegData(115) = Format(Keyn2.GetValue("GenerateCOFF", 0), "")
-        RegData(116) = Format(Keyn2.GetValue("UseBootloaderScript", 0), "")
-        RegData(117) = Keyn2.GetValue("Optimize", 0)
-        RegData(118) = Format(Keyn2.GetValue("DeleteWorkingFiles", 0), "")
-        RegData(119) = Keyn2.GetValue("GCCOptimize", 0)
+        RegData(115) = Format(RegKeyCompiler.GetValue("GenerateCOFF", 0), "")
+        RegData(116) = Format(RegKeyCompiler.GetValue("UseBootloaderScript", 0), "")
+        RegData(117) = RegKeyCompiler.GetValue("Optimize", 0)
+        RegData(118) = Format(RegKeyCompiler.GetValue("DeleteWorkingFiles", 0), "")
+        RegData(119) = RegKeyCompiler.GetValue("GCCOptimize", 0)
 
         Dim curposi As Byte
         Dim finisPosi As Byte
@@ -476,13 +476,13 @@ Module SetFirewing
         curposi = 120
         If SaveProgammers Then
 
-            If Keyn6 Is Nothing Then
+            If RegKeyAvailableProgrammer Is Nothing Then
                 Return False
             End If
 
             RegData(curposi) = "AvailableProgrammer"
 
-            RegData(curposi + 1) = Format(Keyn6.GetValue("Count", 0), "")
+            RegData(curposi + 1) = Format(RegKeyAvailableProgrammer.GetValue("Count", 0), "")
 
             ' Only keys 0 to 5 are read below, so at most six programmers are copied. The Count
             ' text must convert to a Byte.
@@ -496,15 +496,15 @@ Module SetFirewing
 
                 ' CurrentProgrammer is only required and stored when at least one programmer
                 ' exists.
-                If Keyn13 Is Nothing Then
+                If RegKeyCurrentProgrammer Is Nothing Then
                     Return False
                 End If
 
                 RegData(curposi + 2) = "CurrentProgrammer"
 
-                RegData(curposi + 3) = Keyn13.GetValue("DisplayName", 0)
-                RegData(curposi + 4) = Format(Keyn13.GetValue("PluginRedirect", 0), "")
-                RegData(curposi + 5) = Keyn13.GetValue("PluginRedirectName", 0)
+                RegData(curposi + 3) = RegKeyCurrentProgrammer.GetValue("DisplayName", 0)
+                RegData(curposi + 4) = Format(RegKeyCurrentProgrammer.GetValue("PluginRedirect", 0), "")
+                RegData(curposi + 5) = RegKeyCurrentProgrammer.GetValue("PluginRedirectName", 0)
 
 
                 If Keyn7 Is Nothing Then
