@@ -691,7 +691,7 @@ err:
     Public Function ReadFileFire() As Boolean
 
         Dim fileToread As New OpenFileDialog()
-        Dim mByte As Byte
+        Dim mLine As Byte
 
         With fileToread
             .InitialDirectory = Application.StartupPath
@@ -705,14 +705,14 @@ err:
                 Try
 
                     Using objReader As New System.IO.StreamReader(fileToread.FileName)
-                        mByte = 0
+                        mLine = 0
                         ' Reading stops at the first line that is exactly End, and that line is kept
                         ' in RegData. Later lines are ignored. No value line may be the text End, or
                         ' the sections after it are never read.
                         Do
-                            RegData(mByte) = objReader.ReadLine()
-                            mByte += 1
-                        Loop While RegData(mByte - 1) <> "End"
+                            RegData(mLine) = objReader.ReadLine()
+                            mLine += 1
+                        Loop While RegData(mLine - 1) <> "End"
 
                         ReadFileFire = True
                         objReader.Close()
