@@ -715,7 +715,6 @@ err:
                         Loop While RegData(mLine - 1) <> "End"
 
                         ReadFileFire = True
-                        objReader.Close()
                     End Using
 
                 Catch ex As Exception

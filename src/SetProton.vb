@@ -605,7 +605,6 @@ BadFile:        ' set error condition.
                         pozycia = pozycia + 1
                     Loop Until MyVar.RegData((pozycia - 1)) = "End" 'fail starogo formata
                     ReadFileProton = True
-                    sr.Close()
                 End Using
             Catch Ex As Exception
                 MessageBox.Show("Cannot read file from disk. Original error: " & Ex.Message)

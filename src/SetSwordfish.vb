@@ -654,8 +654,6 @@ ErrFormat:
                         PosRead += 1
                     Loop Until RegData(PosRead - 1) = "End"
                     ReadFileSword = True
-
-                    myRead.Close()
                 End Using
             Catch Ex As Exception
                 ' Any error while opening or reading, including index or Byte range errors, ends
